@@ -251,6 +251,8 @@ L1:
         Dim linkUrl As String = CStr(e.Link.LinkData)
 
         System.Diagnostics.Process.Start(linkUrl)
+        ' Mono 6.8 finds xdg-open for an address but never runs it: then call it by name.
+        If Err.Number <> 0 Then System.Diagnostics.Process.Start("xdg-open", linkUrl)
 
     End Sub
 End Class
