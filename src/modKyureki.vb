@@ -161,16 +161,21 @@ L1:
     Private Sub GetCycle(ByVal lngYear As Long, ByRef lngK11 As Long, ByRef lngUru As Long)
 
         Dim i As Long
+        Dim lngChuki As Long
+        Dim lngNext As Long
 
         lngK11 = GetSakuK(GetToujiJD(lngYear))
         lngUru = 0
         If GetSakuK(GetToujiJD(lngYear + 1)) - lngK11 = 13 Then
             '中気 (太陽黄経が30°の倍数になる時) を含まない最初の月が閏月
+            lngChuki = Int(GetSunLongitude(GetSakuJD(lngK11 + 1)) / 30)
             For i = 1 To 12
-                If Int(GetSunLongitude(GetSakuJD(lngK11 + i)) / 30) = Int(GetSunLongitude(GetSakuJD(lngK11 + i + 1)) / 30) Then
+                lngNext = Int(GetSunLongitude(GetSakuJD(lngK11 + i + 1)) / 30)
+                If lngNext = lngChuki Then
                     lngUru = i
                     Exit For
                 End If
+                lngChuki = lngNext
             Next
         End If
 
