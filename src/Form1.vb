@@ -206,7 +206,7 @@ L1:
 
         '1900年1月1日から2249年12月31日
         lngStartJD = 2415020
-        lngEndJD = 2543219
+        lngEndJD = 2542854
 
         ' Round trip over every day in the supported span: Western to lunisolar and back must give
         ' the same zero-padded yyyy/MM/dd string, so Seireki must output that format.
