@@ -83,7 +83,7 @@ L1:
         Dim lngK11 As Long
         Dim lngUru As Long
         Dim i As Long
-        Dim lngJD(5) As Long
+        Dim lngYMDT(5) As Long
 
         Seireki = False
 
@@ -115,8 +115,8 @@ L1:
             GoTo L0
         End If
 
-        GetJD2YMDT(GetSakuJD(lngK11 + i) + lngDay - 1, lngJD)
-        strOut = FormatYMD(lngJD(0), lngJD(1), lngJD(2))
+        GetJD2YMDT(GetSakuJD(lngK11 + i) + lngDay - 1, lngYMDT)
+        strOut = FormatYMD(lngYMDT(0), lngYMDT(1), lngYMDT(2))
 
         Seireki = True
 
